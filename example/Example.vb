@@ -29,18 +29,10 @@ Module Example
         Dim LCnt As Long
 
         Check.LeftBreak(Fnode, Tnode, ACnt, args(1), LeftNode, BCnt)
-        If BCnt = -1 Then
-            Console.WriteLine("Left break points: Start " & args(1) & " leaves no link")
-        Else
-            Console.WriteLine("Left break points: " & Listed(LeftNode, BCnt))
-        End If
+        Console.WriteLine("Left break points: " & Listed(LeftNode, BCnt, "Start " & args(1) & " leaves no link"))
 
         Check.RightBreak(Fnode, Tnode, ACnt, args(2), RightNode, BCnt)
-        If BCnt = -1 Then
-            Console.WriteLine("Right break points: Goal " & args(2) & " ends no link")
-        Else
-            Console.WriteLine("Right break points: " & Listed(RightNode, BCnt))
-        End If
+        Console.WriteLine("Right break points: " & Listed(RightNode, BCnt, "Goal " & args(2) & " ends no link"))
 
         Check.LoopCheck(Fnode, Tnode, ACnt, FLoopRoute, TLoopRoute, LCnt)
         For i As Long = 0 To LCnt - 1
@@ -50,7 +42,9 @@ Module Example
 
     End Sub
 
-    Private Function Listed(ByVal Nodes() As String, ByVal Cnt As Long) As String
+    ' A count of -1 (Start or Goal is on no link) prints Missing instead of the list.
+    Private Function Listed(ByVal Nodes() As String, ByVal Cnt As Long, Optional ByVal Missing As String = "") As String
+        If Cnt = -1 Then Return Missing
         If Cnt = 0 Then Return "none"
         Return String.Join(" ", Nodes, 0, CInt(Cnt))
     End Function
